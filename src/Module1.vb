@@ -51,7 +51,7 @@ Module Module1
                             End If
                             ' The height of 324 is 16 rows times 20 plus the margin. For example,
                             ' 256 entries give a width of 324.
-                            Dim bmp As Bitmap = New Bitmap(20 * (numEntries \ 16) + 4, 324)
+                            Dim bmp As Bitmap = New Bitmap(20 * ((numEntries + 15) \ 16) + 4, 324)
                             ' Step is evaluated once, from the split "Models:" line: one value per
                             ' model plus separators. For example, "Models: CMYK RGB" gives
                             ' position 1 and step 3. Reassigning temp inside the loop does not
@@ -145,7 +145,7 @@ Module Module1
                     b(4) = Int(b.Length / 65536)
                     ' Bytes 2-4 hold the total length in little-endian base-256 digits. For
                     ' example, 70000 gives b(4)=1, b(3)=17 and b(2)=112.
-                    b(3) = (b.Length - 65536 * b(4)) / 256
+                    b(3) = (b.Length - 65536 * b(4)) \ 256
                     b(2) = b.Length - 256 * b(3) - 65536 * b(4)
                     b(5) = 0
                     b(6) = 0
@@ -257,7 +257,7 @@ Module Module1
                             Throw New System.IO.InvalidDataException()
                         End If
                         extraInfo = numEntries.ToString
-                        Dim bmp As Bitmap = New Bitmap(2 * numEntries + 4, 2 * numEntries + 4)
+                        Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
                             ' An empty line ends the palette early. extraInfo still reports the
                             ' declared count.
@@ -316,6 +316,7 @@ Module Module1
                     ' DevIL needs init, a generated image and a bind before load. The result is
                     ' saved as JPEG so GDI+ can read it.
                     ilInit()
+                    ilEnable(&H620)  'IL_FILE_OVERWRITE
                     Dim il_number As Integer = ilGenImage()
                     ilBindImage(il_number)
                     Dim il_isLoad As Boolean = ilLoadImage(fileName)

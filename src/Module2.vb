@@ -11,6 +11,7 @@ Module Module2
     Declare Sub ilBindImage Lib "DevIL.dll" (ByVal Image As Integer)
     Declare Function ilGenImage Lib "DevIL.dll" () As Integer
     Declare Function ilSave Lib "DevIL.dll" (ByVal Type As Integer, ByVal FileName As String) As Boolean
+    Declare Function ilEnable Lib "DevIL.dll" (ByVal Mode As Integer) As Boolean
     Declare Sub iluInit Lib "bin\ILU.dll" ()
 
 End Module

@@ -125,7 +125,7 @@ Module MspReader
                 bitPositions(c) = 2 ^ c
             Next c
 
-            count = 31
+            count = 32
             y1 = 0
             Do
                 x1 = 0
