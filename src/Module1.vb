@@ -5,9 +5,8 @@ Module Module1
         Dim temp As String()
         Dim l_file As New System.IO.FileInfo(fileName)  'Расширение файла
         Dim vf_formatFile As String = l_file.Extension.ToLower     'Расширение файла в малых буквах
-        ' Expects a non-empty extension. With none, Substring throws, and this happens before the
-        ' Try.
-        vf_formatFile = vf_formatFile.Substring(1, vf_formatFile.Length - 1)    'Убираем точку из расширения файла
+        ' A file with no extension gives "", which shows nothing.
+        vf_formatFile = Mid(vf_formatFile, 2)    'Убираем точку из расширения файла
         Dim tempInfo As String
         Dim tempInfo1 As Integer
         Try
@@ -82,6 +81,8 @@ Module Module1
                                 Dim k_y As Integer = (k - 1) Mod 16
                                 Dim k_x As Integer = Int((k - 1) / 16)
                                 graphicsImage.FillRectangle(bsh, 20 * k_x + 4, 4 + 20 * k_y, 16, 16)
+                                graphicsImage.Dispose()
+                                bsh.Dispose()
                             Next
                             extraInfo = numEntries.ToString
                             Form1.PictureBox1.Image = bmp
@@ -114,6 +115,8 @@ Module Module1
                             Dim k_y As Integer = (i - 1) Mod 16
                             Dim k_x As Integer = Int((i - 1) / 16)
                             graphicsImage.FillRectangle(bsh, 20 * k_x + 4, 4 + 20 * k_y, 16, 16)
+                            graphicsImage.Dispose()
+                            bsh.Dispose()
                         Next
                         Form1.PictureBox1.Image = bmp
                     End If
@@ -131,8 +134,8 @@ Module Module1
                     fs.Seek(2, System.IO.SeekOrigin.Begin)
                     fs.WriteByte(curSymbol)
                     fs.Close()
-                    Dim fs2 As New System.IO.FileStream(Application.StartupPath + "/temp.ico", System.IO.FileMode.Open)
-                    Form1.PictureBox1.Image = Image.FromStream(fs2)
+                    Dim fs2 As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Application.StartupPath + "/temp.ico"))
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(fs2))
                     fs2.Close()
                     Kill(Application.StartupPath + "/temp.ico")
                 Case "dib"  'dib - device-independent bitmap
@@ -152,19 +155,31 @@ Module Module1
                     b(7) = 0
                     b(8) = 0
                     b(9) = 0
-                    b(10) = 62
-                    b(11) = 0
+                    ' The pixels follow the info header, the three masks of a 40-byte header with
+                    ' BI_BITFIELDS, and the colour table of 4 bytes a colour. For example, a one-bit
+                    ' DIB with a 40-byte header and 2 colours gives 14 + 40 + 8 = 62.
+                    Dim offset As Integer = 14 + PixelData(0)
+                    If PixelData(0) = 40 And PixelData(16) = 3 Then
+                        offset += 12
+                    End If
+                    Dim colours As Integer = PixelData(32) + 256 * PixelData(33)
+                    If colours = 0 And PixelData(14) <= 8 Then
+                        colours = 2 ^ PixelData(14)
+                    End If
+                    offset += 4 * colours
+                    b(10) = offset Mod 256
+                    b(11) = offset \ 256
                     b(12) = 0
                     b(13) = 0
                     Dim bmp As New System.IO.MemoryStream(b)
-                    Form1.PictureBox1.Image = Image.FromStream(bmp)
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(bmp))
                     bmp.Close()
                 Case "eps"  'EPS - Encapsulated PostScript
                     EpsViewer.EPSView(fileName)
                     ' Expects 123.bmp in the startup folder once EPSView returns. If it is
                     ' missing, the FileStream throws and the error message appears.
                     Dim fs2 As New System.IO.FileStream(Application.StartupPath + "/123.bmp", System.IO.FileMode.Open)
-                    Form1.PictureBox1.Image = Image.FromStream(fs2)
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(fs2))
                     fs2.Close()
                     Kill(Application.StartupPath + "/123.bmp")
                 Case "gif"  'GIF
@@ -175,10 +190,9 @@ Module Module1
                     If PixelData(0) = 155 And PixelData(1) = 0 Then
                         numEntries = PixelData.Length - 4
                         extraInfo = numEntries.ToString
-                        ' The width is the data byte count minus 156 and the height is that count
-                        ' minus 536. If PixelData has fewer than 541 bytes, one is zero or less
-                        ' and Bitmap throws. For example, 1000 data bytes give 844 x 464.
-                        Dim bmp As Bitmap = New Bitmap(numEntries + 4 - 160, numEntries + 4 - 540)
+                        ' One column of 24 swatches at a 20-pixel pitch for each 24 bytes, plus
+                        ' the margin. For example, 1000 data bytes give 844 x 484.
+                        Dim bmp As Bitmap = New Bitmap(20 * ((numEntries + 23) \ 24) + 4, 20 * 24 + 4)
                         For i = 1 To numEntries
                             Dim b(2) As Byte
                             b(0) = PixelData(i + 3)
@@ -189,6 +203,8 @@ Module Module1
                             Dim k_y As Integer = (i - 1) Mod 24
                             Dim k_x As Integer = Int((i - 1) / 24)
                             graphicsImage.FillRectangle(bsh, 20 * k_x + 4, 4 + 20 * k_y, 16, 16)
+                            graphicsImage.Dispose()
+                            bsh.Dispose()
                         Next
                         Form1.PictureBox1.Image = bmp
                     End If
@@ -202,7 +218,7 @@ Module Module1
                     If PixelData(0) = 73 And PixelData(1) = 73 Then
                         numEntries = PixelData.Length - 298
                         extraInfo = numEntries.ToString
-                        Dim bmp As Bitmap = New Bitmap(numEntries \ 200 + 210, numEntries \ 200 + 190)
+                        Dim bmp As Bitmap = New Bitmap(2 * ((numEntries + 239) \ 240) + 2, 2 * 240 + 2)
                         For i = 1 To numEntries
                             Dim b(2) As Byte
                             b(0) = PixelData(i + 297)
@@ -213,6 +229,8 @@ Module Module1
                             Dim k_y As Integer = (i - 1) Mod 240
                             Dim k_x As Integer = Int((i - 1) / 240)
                             graphicsImage.FillRectangle(bsh, 2 * k_x + 1, 1 + 2 * k_y, 2, 2)
+                            graphicsImage.Dispose()
+                            bsh.Dispose()
                         Next
                         Form1.PictureBox1.Image = bmp
                     End If
@@ -242,6 +260,8 @@ Module Module1
                             Dim k_y As Integer = (i - 1) Mod 16
                             Dim k_x As Integer = Int((i - 1) / 16)
                             graphicsImage.FillRectangle(bsh, 20 * k_x + 4, 4 + 20 * k_y, 16, 16)
+                            graphicsImage.Dispose()
+                            bsh.Dispose()
                         Next
                         Form1.PictureBox1.Image = bmp
                     ElseIf ExtraNames(0) = "CWPAL" Then
@@ -276,6 +296,8 @@ Module Module1
                             Dim k_y As Integer = (i - 1) Mod 16
                             Dim k_x As Integer = Int((i - 1) / 16)
                             graphicsImage.FillRectangle(bsh, 20 * k_x + 4, 4 + 20 * k_y, 16, 16)
+                            graphicsImage.Dispose()
+                            bsh.Dispose()
                         Next
                         Form1.PictureBox1.Image = bmp
                     End If
@@ -328,7 +350,7 @@ Module Module1
                     Dim tempImage As Image = bmp
                     Dim tempBmp As New System.IO.MemoryStream
                     tempImage.Save(tempBmp, System.Drawing.Imaging.ImageFormat.Jpeg)
-                    Form1.PictureBox1.Image = Image.FromStream(tempBmp)
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(tempBmp))
                     tempBmp.Close()
                     numTemp += 1
                 Case "pcx"  'Upgrades to PCX

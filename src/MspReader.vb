@@ -130,7 +130,7 @@ Module MspReader
             Do
                 x1 = 0
                 Do
-                    xresult = PixelData(count)
+                    xresult = data(count)
                     count = count + 1
 
                     For b = 0 To 7

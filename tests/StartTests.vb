@@ -69,10 +69,12 @@ Public Class StartTests
         Dim bmp As Bitmap = Open("a.gmp")
         AssertPixel(bmp, 12, 12, Color.FromArgb(10, 10, 10))
         AssertPixel(bmp, 32, 12, Color.FromArgb(200, 200, 200))
+        AssertPixel(bmp, 12, 472, Color.FromArgb(10, 10, 10))
         Assert.Equal("1000", form.Label1.Text)
         bmp = Open("a.msk")
         AssertPixel(bmp, 1, 1, Color.FromArgb(10, 10, 10))
         AssertPixel(bmp, 3, 1, Color.FromArgb(200, 200, 200))
+        AssertPixel(bmp, 1, 479, Color.FromArgb(10, 10, 10))
         Assert.Equal("480", form.Label1.Text)
     End Sub
 
@@ -122,12 +124,14 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub BadFilesShowErrorAndKeepThePicture()
+    Public Sub BadFilesKeepThePicture()
         Dim before As New Bitmap(1, 1)
         form.PictureBox1.Image = before
-        ' A count larger than the lines, and a component that overflows a Byte.
+        ' A count larger than the lines, and a component that overflows a Byte, show "Error!".
         For Each name In {"bad.pal", "bad.clr"}
             Assert.Same(before, Open(name, True))
         Next
+        ' A file with no extension shows nothing.
+        Assert.Same(before, Open("none"))
     End Sub
 End Class
