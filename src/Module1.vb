@@ -1,17 +1,17 @@
 Module Module1
     Public Sub Start()
         Dim numEntries As Integer
-        Dim l_i As Integer
-        Dim temp As String()
-        Dim l_file As New System.IO.FileInfo(fileName)  'Расширение файла
-        Dim vf_formatFile As String = l_file.Extension.ToLower     'Расширение файла в малых буквах
+        Dim dataLine As Integer
+        Dim fields As String()
+        Dim fileInfo As New System.IO.FileInfo(fileName)  'Расширение файла
+        Dim extension As String = fileInfo.Extension.ToLower     'Расширение файла в малых буквах
         ' A file with no extension gives "", which shows nothing.
-        vf_formatFile = Mid(vf_formatFile, 2)    'Убираем точку из расширения файла
-        Dim tempInfo As String
-        Dim tempInfo1 As Integer
+        extension = Mid(extension, 2)    'Убираем точку из расширения файла
+        Dim line As String
+        Dim firstSpace As Integer
         Try
             ' An extension not listed here shows nothing and leaves the picture unchanged.
-            Select Case vf_formatFile   'Выбираем что делать согласно правилам обработки
+            Select Case extension   'Выбираем что делать согласно правилам обработки
                 Case "acf"  'ACF - Program Files, PCX
                     If ExtraNames(0) = "ACF 1.0" Then
                         Dim position As Integer = -1 'Номер в массиве, с которого начинаются пиксели изображения
@@ -23,10 +23,10 @@ Module Module1
                                 ' Columns named after "Models:" are split on spaces. position is
                                 ' the index of "RGB" among them, so it stays -1 when there is no
                                 ' RGB column and nothing is drawn.
-                                tempInfo = Trim(Mid(ExtraNames(i), 8, ExtraNames(i).Length - 8 + 1))
-                                temp = tempInfo.Split(" "c)
-                                For n = 0 To temp.Length - 1
-                                    If temp(n) = "RGB" Then
+                                line = Trim(Mid(ExtraNames(i), 8, ExtraNames(i).Length - 8 + 1))
+                                fields = line.Split(" "c)
+                                For n = 0 To fields.Length - 1
+                                    If fields(n) = "RGB" Then
                                         position = n
                                         Exit For
                                     End If
@@ -36,7 +36,7 @@ Module Module1
                             ' "Models:" or "Entries:" line that comes later is ignored.
                             If Mid(ExtraNames(i), 1, 5) = "Data:" Then 'Начало пикселей
                                 getData = True
-                                l_i = i + 1
+                                dataLine = i + 1
                                 Exit For
                             ElseIf Mid(ExtraNames(i), 1, 8) = "Entries:" Then  'Количество цветов
                                 numEntries = Val(Trim(Mid(ExtraNames(i), 9, ExtraNames(i).Length - 8)))
@@ -53,25 +53,25 @@ Module Module1
                             Dim bmp As Bitmap = New Bitmap(20 * ((numEntries + 15) \ 16) + 4, 324)
                             ' Step is evaluated once, from the split "Models:" line: one value per
                             ' model plus separators. For example, "Models: CMYK RGB" gives
-                            ' position 1 and step 3. Reassigning temp inside the loop does not
+                            ' position 1 and step 3. Reassigning fields inside the loop does not
                             ' change it.
-                            For i = l_i + position To ExtraNames.Length - 1 Step temp.Length - 1 + 2
+                            For i = dataLine + position To ExtraNames.Length - 1 Step fields.Length - 1 + 2
                                 k += 1
-                                tempInfo = ExtraNames(i)
-                                For pos = 1 To tempInfo.Length
+                                line = ExtraNames(i)
+                                For pos = 1 To line.Length
                                     ' Tabs become spaces so that Split(" ") also separates
                                     ' tab-delimited values.
-                                    If Mid(tempInfo, pos, 1) = vbTab Then
-                                        Mid(tempInfo, pos, 1) = " "
+                                    If Mid(line, pos, 1) = vbTab Then
+                                        Mid(line, pos, 1) = " "
                                     End If
                                 Next
-                                temp = tempInfo.Split(" "c)
+                                fields = line.Split(" "c)
                                 Dim b() As Byte
                                 ReDim b(2)
                                 For i2 = 0 To 2
                                     ' Mod 256 keeps each value within Byte. A value like 300
                                     ' becomes 44 instead of overflowing.
-                                    b(i2) = Val(temp(i2)) Mod 256
+                                    b(i2) = Val(fields(i2)) Mod 256
                                 Next
                                 Dim graphicsImage As Graphics = Graphics.FromImage(bmp)
                                 Dim bsh As SolidBrush = New SolidBrush(Color.FromArgb(b(0), b(1), b(2)))
@@ -101,14 +101,14 @@ Module Module1
                         extraInfo = numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
-                            tempInfo = ExtraNames(i + 2)
-                            temp = tempInfo.Split(" "c)
+                            line = ExtraNames(i + 2)
+                            fields = line.Split(" "c)
                             Dim b() As Byte
                             ReDim b(2)
                             For i2 = 0 To 2
                                 ' Components are not clamped, so a value above 255 overflows Byte
                                 ' and shows the error message.
-                                b(i2) = Val(temp(i2))
+                                b(i2) = Val(fields(i2))
                             Next
                             Dim graphicsImage As Graphics = Graphics.FromImage(bmp)
                             Dim bsh As SolidBrush = New SolidBrush(Color.FromArgb(b(0), b(1), b(2)))
@@ -245,15 +245,15 @@ Module Module1
                         extraInfo = numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
-                            tempInfo = ExtraNames(i + 2)
-                            temp = tempInfo.Split(" "c)
+                            line = ExtraNames(i + 2)
+                            fields = line.Split(" "c)
                             Dim b() As Byte
                             ReDim b(2)
                             For i2 = 0 To 2
                                 ' NeoPaint components are multiplied by 4, so 63 becomes 252. Any
                                 ' value of 64 or more overflows Byte and ends in the error
                                 ' message.
-                                b(i2) = Val(temp(i2)) * 4
+                                b(i2) = Val(fields(i2)) * 4
                             Next
                             Dim graphicsImage As Graphics = Graphics.FromImage(bmp)
                             Dim bsh As SolidBrush = New SolidBrush(Color.FromArgb(b(0), b(1), b(2)))
@@ -267,11 +267,11 @@ Module Module1
                     ElseIf ExtraNames(0) = "CWPAL" Then
                         ' Only the text before the first space is the count. For example, "16 x"
                         ' gives 16.
-                        tempInfo1 = InStr(1, ExtraNames(2), " ")
-                        If tempInfo1 = 0 Then
+                        firstSpace = InStr(1, ExtraNames(2), " ")
+                        If firstSpace = 0 Then
                             numEntries = Val(ExtraNames(2))
                         Else
-                            numEntries = Val(Mid(ExtraNames(2), 1, tempInfo1 - 1))
+                            numEntries = Val(Mid(ExtraNames(2), 1, firstSpace - 1))
                         End If
                         If numEntries > ExtraNames.Length - 3 Then
                             Throw New System.IO.InvalidDataException()
@@ -284,12 +284,12 @@ Module Module1
                             If ExtraNames(i + 2) = "" Then
                                 Exit For
                             End If
-                            tempInfo = ExtraNames(i + 2)
-                            temp = tempInfo.Split(" "c)
+                            line = ExtraNames(i + 2)
+                            fields = line.Split(" "c)
                             Dim b() As Byte
                             ReDim b(2)
                             For i2 = 0 To 2
-                                b(i2) = Val(temp(i2))
+                                b(i2) = Val(fields(i2))
                             Next
                             Dim graphicsImage As Graphics = Graphics.FromImage(bmp)
                             Dim bsh As SolidBrush = New SolidBrush(Color.FromArgb(b(0), b(1), b(2)))
@@ -310,10 +310,10 @@ Module Module1
                         extraInfo = "2x2; " + numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
-                            tempInfo = ExtraNames(i + 2)
-                            temp = tempInfo.Split(" "c)
+                            line = ExtraNames(i + 2)
+                            fields = line.Split(" "c)
                             For b1 = 0 To 7
-                                Dim b As Byte = Val(temp(b1))
+                                Dim b As Byte = Val(fields(b1))
                                 ' Convert.ToString drops leading zeros, so PadLeft restores eight
                                 ' digits. Digit b2 is then row b2, with the top bit on the top
                                 ' row. For example, 129 gives "10000001", which sets rows 0 and 7
