@@ -8,8 +8,8 @@ Public Class Form1
 
     Public Sub OpenFile(path As String)
         fileName = path
-        PixelData = IO.File.ReadAllBytes(path)
-        ExtraNames = IO.File.ReadAllLines(path)
+        FileBytes = IO.File.ReadAllBytes(path)
+        FileLines = IO.File.ReadAllLines(path)
         extraInfo = ""
         Label1.Text = ""
         Start()

@@ -13,17 +13,17 @@ Module Module1
             ' An extension not listed here shows nothing and leaves the picture unchanged.
             Select Case extension   'Выбираем что делать согласно правилам обработки
                 Case "acf"  'ACF - Program Files, PCX
-                    If ExtraNames(0) = "ACF 1.0" Then
+                    If FileLines(0) = "ACF 1.0" Then
                         Dim position As Integer = -1 'Номер в массиве, с которого начинаются пиксели изображения
                         Dim getData As Boolean = False
                         Dim k As Integer = 0 'k - пиксель
                         Dim m As Integer = -1 'm - цвет
-                        For i = 1 To ExtraNames.Length - 1
-                            If Mid(ExtraNames(i), 1, 7) = "Models:" Then  'Определяем цвета
+                        For i = 1 To FileLines.Length - 1
+                            If Mid(FileLines(i), 1, 7) = "Models:" Then  'Определяем цвета
                                 ' Columns named after "Models:" are split on spaces. position is
                                 ' the index of "RGB" among them, so it stays -1 when there is no
                                 ' RGB column and nothing is drawn.
-                                line = Trim(Mid(ExtraNames(i), 8, ExtraNames(i).Length - 8 + 1))
+                                line = Trim(Mid(FileLines(i), 8, FileLines(i).Length - 8 + 1))
                                 fields = line.Split(" "c)
                                 For n = 0 To fields.Length - 1
                                     If fields(n) = "RGB" Then
@@ -34,18 +34,18 @@ Module Module1
                             End If
                             ' Rows start on the line after "Data:". The scan stops here, so a
                             ' "Models:" or "Entries:" line that comes later is ignored.
-                            If Mid(ExtraNames(i), 1, 5) = "Data:" Then 'Начало пикселей
+                            If Mid(FileLines(i), 1, 5) = "Data:" Then 'Начало пикселей
                                 getData = True
                                 dataLine = i + 1
                                 Exit For
-                            ElseIf Mid(ExtraNames(i), 1, 8) = "Entries:" Then  'Количество цветов
-                                numEntries = Val(Trim(Mid(ExtraNames(i), 9, ExtraNames(i).Length - 8)))
+                            ElseIf Mid(FileLines(i), 1, 8) = "Entries:" Then  'Количество цветов
+                                numEntries = Val(Trim(Mid(FileLines(i), 9, FileLines(i).Length - 8)))
                             End If
                         Next
                         If position > -1 Then
                             ' A declared count larger than the line count is rejected before any
                             ' Bitmap is sized from it.
-                            If numEntries > ExtraNames.Length Then
+                            If numEntries > FileLines.Length Then
                                 Throw New System.IO.InvalidDataException()
                             End If
                             ' The height of 324 is 16 rows times 20 plus the margin. For example,
@@ -55,9 +55,9 @@ Module Module1
                             ' model plus separators. For example, "Models: CMYK RGB" gives
                             ' position 1 and step 3. Reassigning fields inside the loop does not
                             ' change it.
-                            For i = dataLine + position To ExtraNames.Length - 1 Step fields.Length - 1 + 2
+                            For i = dataLine + position To FileLines.Length - 1 Step fields.Length - 1 + 2
                                 k += 1
-                                line = ExtraNames(i)
+                                line = FileLines(i)
                                 For pos = 1 To line.Length
                                     ' Tabs become spaces so that Split(" ") also separates
                                     ' tab-delimited values.
@@ -91,17 +91,17 @@ Module Module1
                 Case "bmp"  'bmp, diz, rle - Bitmap Graphic
                     Form1.PictureBox1.Image = Image.FromFile(fileName)
                 Case "clr"  'CLR Files CWCLR - Color Blender files
-                    If ExtraNames(0) = "CWCLR" Then
+                    If FileLines(0) = "CWCLR" Then
                         ' The colour count is on the third line and entries follow from index 3.
                         ' This guard requires at least that many lines.
-                        numEntries = Val(ExtraNames(2))
-                        If numEntries > ExtraNames.Length - 3 Then
+                        numEntries = Val(FileLines(2))
+                        If numEntries > FileLines.Length - 3 Then
                             Throw New System.IO.InvalidDataException()
                         End If
                         extraInfo = numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
-                            line = ExtraNames(i + 2)
+                            line = FileLines(i + 2)
                             fields = line.Split(" "c)
                             Dim b() As Byte
                             ReDim b(2)
@@ -141,8 +141,8 @@ Module Module1
                 Case "dib"  'dib - device-independent bitmap
                     ' A 14-byte file header is prepended so that Image.FromStream reads the bare
                     ' DIB as a BMP.
-                    Dim b(PixelData.Length + 14) As Byte
-                    Array.Copy(PixelData, 0, b, 14, PixelData.Length)
+                    Dim b(FileBytes.Length + 14) As Byte
+                    Array.Copy(FileBytes, 0, b, 14, FileBytes.Length)
                     b(0) = 66 'B
                     b(1) = 77 'M
                     b(4) = Int(b.Length / 65536)
@@ -158,13 +158,13 @@ Module Module1
                     ' The pixels follow the info header, the three masks of a 40-byte header with
                     ' BI_BITFIELDS, and the colour table of 4 bytes a colour. For example, a one-bit
                     ' DIB with a 40-byte header and 2 colours gives 14 + 40 + 8 = 62.
-                    Dim offset As Integer = 14 + PixelData(0)
-                    If PixelData(0) = 40 And PixelData(16) = 3 Then
+                    Dim offset As Integer = 14 + FileBytes(0)
+                    If FileBytes(0) = 40 And FileBytes(16) = 3 Then
                         offset += 12
                     End If
-                    Dim colours As Integer = PixelData(32) + 256 * PixelData(33)
-                    If colours = 0 And PixelData(14) <= 8 Then
-                        colours = 2 ^ PixelData(14)
+                    Dim colours As Integer = FileBytes(32) + 256 * FileBytes(33)
+                    If colours = 0 And FileBytes(14) <= 8 Then
+                        colours = 2 ^ FileBytes(14)
                     End If
                     offset += 4 * colours
                     b(10) = offset Mod 256
@@ -187,17 +187,17 @@ Module Module1
                 Case "gmp"  'GMP - GEM Bitmap Format
                     ' Data starts at byte 4, and each byte is drawn as one grey swatch with 24 per
                     ' column.
-                    If PixelData(0) = 155 And PixelData(1) = 0 Then
-                        numEntries = PixelData.Length - 4
+                    If FileBytes(0) = 155 And FileBytes(1) = 0 Then
+                        numEntries = FileBytes.Length - 4
                         extraInfo = numEntries.ToString
                         ' One column of 24 swatches at a 20-pixel pitch for each 24 bytes, plus
                         ' the margin. For example, 1000 data bytes give 844 x 484.
                         Dim bmp As Bitmap = New Bitmap(20 * ((numEntries + 23) \ 24) + 4, 20 * 24 + 4)
                         For i = 1 To numEntries
                             Dim b(2) As Byte
-                            b(0) = PixelData(i + 3)
-                            b(1) = PixelData(i + 3)
-                            b(2) = PixelData(i + 3)
+                            b(0) = FileBytes(i + 3)
+                            b(1) = FileBytes(i + 3)
+                            b(2) = FileBytes(i + 3)
                             Dim graphicsImage As Graphics = Graphics.FromImage(bmp)
                             Dim bsh As SolidBrush = New SolidBrush(Color.FromArgb(b(0), b(1), b(2)))
                             Dim k_y As Integer = (i - 1) Mod 24
@@ -215,15 +215,15 @@ Module Module1
                 Case "msk"  'MSK, ACL - Masking Files PM, MIL, OOC, WPG, BMW, IF, GC1, XP, CDR, WMF, JGO, WRL, WRI, 8BP. CAM. CL5. CLP. DOC
                     ' Data starts after a 298-byte header. Each byte becomes a grey 2x2 dot, with
                     ' 240 dots per column and a 1-pixel margin.
-                    If PixelData(0) = 73 And PixelData(1) = 73 Then
-                        numEntries = PixelData.Length - 298
+                    If FileBytes(0) = 73 And FileBytes(1) = 73 Then
+                        numEntries = FileBytes.Length - 298
                         extraInfo = numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(2 * ((numEntries + 239) \ 240) + 2, 2 * 240 + 2)
                         For i = 1 To numEntries
                             Dim b(2) As Byte
-                            b(0) = PixelData(i + 297)
-                            b(1) = PixelData(i + 297)
-                            b(2) = PixelData(i + 297)
+                            b(0) = FileBytes(i + 297)
+                            b(1) = FileBytes(i + 297)
+                            b(2) = FileBytes(i + 297)
                             Dim graphicsImage As Graphics = Graphics.FromImage(bmp)
                             Dim bsh As SolidBrush = New SolidBrush(Color.FromArgb(b(0), b(1), b(2)))
                             Dim k_y As Integer = (i - 1) Mod 240
@@ -237,15 +237,15 @@ Module Module1
                 Case "msp"  'MSP - Paint Files
                     Form1.PictureBox1.Image = MspReader.MSPView(fileName)
                 Case "pal"  'PAL - Palette Files
-                    If ExtraNames(0) = "NeoPaint Palette File" Then
-                        numEntries = Val(ExtraNames(2))
-                        If numEntries > ExtraNames.Length - 3 Then
+                    If FileLines(0) = "NeoPaint Palette File" Then
+                        numEntries = Val(FileLines(2))
+                        If numEntries > FileLines.Length - 3 Then
                             Throw New System.IO.InvalidDataException()
                         End If
                         extraInfo = numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
-                            line = ExtraNames(i + 2)
+                            line = FileLines(i + 2)
                             fields = line.Split(" "c)
                             Dim b() As Byte
                             ReDim b(2)
@@ -264,16 +264,16 @@ Module Module1
                             bsh.Dispose()
                         Next
                         Form1.PictureBox1.Image = bmp
-                    ElseIf ExtraNames(0) = "CWPAL" Then
+                    ElseIf FileLines(0) = "CWPAL" Then
                         ' Only the text before the first space is the count. For example, "16 x"
                         ' gives 16.
-                        firstSpace = InStr(1, ExtraNames(2), " ")
+                        firstSpace = InStr(1, FileLines(2), " ")
                         If firstSpace = 0 Then
-                            numEntries = Val(ExtraNames(2))
+                            numEntries = Val(FileLines(2))
                         Else
-                            numEntries = Val(Mid(ExtraNames(2), 1, firstSpace - 1))
+                            numEntries = Val(Mid(FileLines(2), 1, firstSpace - 1))
                         End If
-                        If numEntries > ExtraNames.Length - 3 Then
+                        If numEntries > FileLines.Length - 3 Then
                             Throw New System.IO.InvalidDataException()
                         End If
                         extraInfo = numEntries.ToString
@@ -281,10 +281,10 @@ Module Module1
                         For i = 1 To numEntries
                             ' An empty line ends the palette early. extraInfo still reports the
                             ' declared count.
-                            If ExtraNames(i + 2) = "" Then
+                            If FileLines(i + 2) = "" Then
                                 Exit For
                             End If
-                            line = ExtraNames(i + 2)
+                            line = FileLines(i + 2)
                             fields = line.Split(" "c)
                             Dim b() As Byte
                             ReDim b(2)
@@ -302,15 +302,15 @@ Module Module1
                         Form1.PictureBox1.Image = bmp
                     End If
                 Case "pat"  'PAT - Pattern Files
-                    If ExtraNames(0) = "NeoPaint Pattern File" Then
-                        numEntries = Val(ExtraNames(2))
-                        If numEntries > ExtraNames.Length - 3 Then
+                    If FileLines(0) = "NeoPaint Pattern File" Then
+                        numEntries = Val(FileLines(2))
+                        If numEntries > FileLines.Length - 3 Then
                             Throw New System.IO.InvalidDataException()
                         End If
                         extraInfo = "2x2; " + numEntries.ToString
                         Dim bmp As Bitmap = New Bitmap(20 * numEntries + 4, 20 * numEntries + 4)
                         For i = 1 To numEntries
-                            line = ExtraNames(i + 2)
+                            line = FileLines(i + 2)
                             fields = line.Split(" "c)
                             For b1 = 0 To 7
                                 Dim b As Byte = Val(fields(b1))

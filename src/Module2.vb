@@ -2,8 +2,8 @@ Module Module2
     Public fileName As String
     Public extraInfo As String
 
-    Public PixelData() As Byte
-    Public ExtraNames() As String
+    Public FileBytes() As Byte
+    Public FileLines() As String
     Public numTemp As Integer
 
     Declare Function ilLoadImage Lib "DevIL.dll" (ByVal FileName As String) As Boolean
