@@ -15,9 +15,7 @@ Module Module1
                 Case "acf"  'ACF - Program Files, PCX
                     If FileLines(0) = "ACF 1.0" Then
                         Dim position As Integer = -1 'Номер в массиве, с которого начинаются пиксели изображения
-                        Dim getData As Boolean = False
                         Dim k As Integer = 0 'k - пиксель
-                        Dim m As Integer = -1 'm - цвет
                         For i = 1 To FileLines.Length - 1
                             If Mid(FileLines(i), 1, 7) = "Models:" Then  'Определяем цвета
                                 ' Columns named after "Models:" are split on spaces. position is
@@ -35,7 +33,6 @@ Module Module1
                             ' Rows start on the line after "Data:". The scan stops here, so a
                             ' "Models:" or "Entries:" line that comes later is ignored.
                             If Mid(FileLines(i), 1, 5) = "Data:" Then 'Начало пикселей
-                                getData = True
                                 dataLine = i + 1
                                 Exit For
                             ElseIf Mid(FileLines(i), 1, 8) = "Entries:" Then  'Количество цветов
@@ -127,16 +124,16 @@ Module Module1
                     System.IO.File.Copy(fileName, Application.StartupPath + "\temp.ico", True)
                     Dim fs As System.IO.FileStream
                     fs = New System.IO.FileStream(Application.StartupPath + "\temp.ico", System.IO.FileMode.Open)
-                    Dim curSymbol As Byte = 1
+                    Dim iconType As Byte = 1
                     ' Byte 2 is the low byte of the ICO/CUR header's image-type field. Writing 1
                     ' marks the copy as an icon so it is read as one. The original file is never
                     ' modified.
                     fs.Seek(2, System.IO.SeekOrigin.Begin)
-                    fs.WriteByte(curSymbol)
+                    fs.WriteByte(iconType)
                     fs.Close()
-                    Dim fs2 As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Application.StartupPath + "/temp.ico"))
-                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(fs2))
-                    fs2.Close()
+                    Dim icoStream As New System.IO.MemoryStream(System.IO.File.ReadAllBytes(Application.StartupPath + "/temp.ico"))
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(icoStream))
+                    icoStream.Close()
                     Kill(Application.StartupPath + "/temp.ico")
                 Case "dib"  'dib - device-independent bitmap
                     ' A 14-byte file header is prepended so that Image.FromStream reads the bare
@@ -171,16 +168,16 @@ Module Module1
                     b(11) = offset \ 256
                     b(12) = 0
                     b(13) = 0
-                    Dim bmp As New System.IO.MemoryStream(b)
-                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(bmp))
-                    bmp.Close()
+                    Dim bmpStream As New System.IO.MemoryStream(b)
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(bmpStream))
+                    bmpStream.Close()
                 Case "eps"  'EPS - Encapsulated PostScript
                     EpsViewer.EPSView(fileName)
                     ' Expects 123.bmp in the startup folder once EPSView returns. If it is
                     ' missing, the FileStream throws and the error message appears.
-                    Dim fs2 As New System.IO.FileStream(Application.StartupPath + "/123.bmp", System.IO.FileMode.Open)
-                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(fs2))
-                    fs2.Close()
+                    Dim bmpStream As New System.IO.FileStream(Application.StartupPath + "/123.bmp", System.IO.FileMode.Open)
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(bmpStream))
+                    bmpStream.Close()
                     Kill(Application.StartupPath + "/123.bmp")
                 Case "gif"  'GIF
                     Form1.PictureBox1.Image = Image.FromFile(fileName)
@@ -341,29 +338,25 @@ Module Module1
                     ilEnable(&H620)  'IL_FILE_OVERWRITE
                     Dim il_number As Integer = ilGenImage()
                     ilBindImage(il_number)
-                    Dim il_isLoad As Boolean = ilLoadImage(fileName)
+                    ilLoadImage(fileName)
                     Dim il_jpg As Integer = &H425  'JPG
                     ilSave(il_jpg, Application.StartupPath + "\temp" + numTemp.ToString + ".jpg")  'Конвертация в формат jpg
                     ' Bitmap(path) keeps the file open, so each conversion writes a new name
                     ' numbered by numTemp rather than overwriting one file.
                     Dim bmp As Bitmap = New Bitmap(Application.StartupPath + "\temp" + numTemp.ToString + ".jpg")
-                    Dim tempImage As Image = bmp
-                    Dim tempBmp As New System.IO.MemoryStream
-                    tempImage.Save(tempBmp, System.Drawing.Imaging.ImageFormat.Jpeg)
-                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(tempBmp))
-                    tempBmp.Close()
+                    Dim jpgStream As New System.IO.MemoryStream
+                    bmp.Save(jpgStream, System.Drawing.Imaging.ImageFormat.Jpeg)
+                    Form1.PictureBox1.Image = New Bitmap(Image.FromStream(jpgStream))
+                    jpgStream.Close()
                     numTemp += 1
                 Case "pcx"  'Upgrades to PCX
-                    Dim bmp As Bitmap = DmitryBrant.ImageFormats.BitmapExtensions.Load(fileName)
-                    Form1.PictureBox1.Image = bmp
+                    Form1.PictureBox1.Image = DmitryBrant.ImageFormats.BitmapExtensions.Load(fileName)
                 Case "ras"  '*.RAS
-                    Dim bmp As Bitmap = DmitryBrant.ImageFormats.BitmapExtensions.Load(fileName)
-                    Form1.PictureBox1.Image = bmp
+                    Form1.PictureBox1.Image = DmitryBrant.ImageFormats.BitmapExtensions.Load(fileName)
                 Case "rle"  '*.RLE
                     Form1.PictureBox1.Image = Image.FromFile(fileName)
                 Case "tga"  '*.TGA
-                    Dim bmp As Bitmap = DmitryBrant.ImageFormats.BitmapExtensions.Load(fileName)
-                    Form1.PictureBox1.Image = bmp
+                    Form1.PictureBox1.Image = DmitryBrant.ImageFormats.BitmapExtensions.Load(fileName)
                 Case "tif"  '*.TIF and .TIFF
                     Form1.PictureBox1.Image = Image.FromFile(fileName)
             End Select
