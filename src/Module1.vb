@@ -63,8 +63,7 @@ Module Module1
                                     End If
                                 Next
                                 fields = line.Split(" "c)
-                                Dim b() As Byte
-                                ReDim b(2)
+                                Dim b(2) As Byte
                                 For i2 = 0 To 2
                                     ' Mod 256 keeps each value within Byte. A value like 300
                                     ' becomes 44 instead of overflowing.
@@ -100,8 +99,7 @@ Module Module1
                         For i = 1 To numEntries
                             line = FileLines(i + 2)
                             fields = line.Split(" "c)
-                            Dim b() As Byte
-                            ReDim b(2)
+                            Dim b(2) As Byte
                             For i2 = 0 To 2
                                 ' Components are not clamped, so a value above 255 overflows Byte
                                 ' and shows the error message.
@@ -244,8 +242,7 @@ Module Module1
                         For i = 1 To numEntries
                             line = FileLines(i + 2)
                             fields = line.Split(" "c)
-                            Dim b() As Byte
-                            ReDim b(2)
+                            Dim b(2) As Byte
                             For i2 = 0 To 2
                                 ' NeoPaint components are multiplied by 4, so 63 becomes 252. Any
                                 ' value of 64 or more overflows Byte and ends in the error
@@ -283,8 +280,7 @@ Module Module1
                             End If
                             line = FileLines(i + 2)
                             fields = line.Split(" "c)
-                            Dim b() As Byte
-                            ReDim b(2)
+                            Dim b(2) As Byte
                             For i2 = 0 To 2
                                 b(i2) = Val(fields(i2))
                             Next
