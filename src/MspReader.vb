@@ -16,15 +16,15 @@ Module MspReader
         Public padding As String ' (6bytes)
     End Structure
 
-    Public Function MSPView(file1 As String) As Bitmap
+    Public Function MSPView(path As String) As Bitmap
         msp.magic = Space(4)
         msp.reserved = Space(4)
         msp.padding = Space(6)
-        Return ShowMSP(file1)
+        Return ShowMSP(path)
     End Function
-    Private Function ShowMSP(file1 As String) As Bitmap
+    Private Function ShowMSP(path As String) As Bitmap
         Dim data() As Byte
-        data = IO.File.ReadAllBytes(file1)
+        data = IO.File.ReadAllBytes(path)
         Dim msp As MSPheader
 
         msp.magic = Chr(data(0)) & Chr(data(1)) & Chr(data(2)) & Chr(data(3))
@@ -38,7 +38,7 @@ Module MspReader
         msp.printerheight = data(18) + 256 * data(19)
         msp.checksum = data(22) + 256 * data(23)
         msp.padding = Chr(data(24)) & Chr(data(25)) & Chr(data(26)) & Chr(data(27)) & Chr(data(28)) & Chr(data(29)) & Chr(data(30)) & Chr(data(31))
-        Dim dataColour() As Byte
+        Dim rowData() As Byte
         Dim imageObject As New Bitmap(msp.imagewidth + 8, msp.imageheight + 8)
         Dim xresult As Integer
         Dim b As Integer
@@ -48,40 +48,40 @@ Module MspReader
         Dim c, j, k, x, y As Integer
 
         If msp.magic = "LinS" Then
-            Dim rowOffset(imageHeight - 1) As Integer
+            Dim rowLength(imageHeight - 1) As Integer
             Dim bitPositions(8) As Integer
             Dim pointer As Integer = 32
             Dim row As Integer
-            Dim redCount As Integer
+            Dim runType As Integer
 
             For row = 0 To imageHeight - 1
-                rowOffset(row) = data(pointer + c) + 256 * data(pointer + 1 + c)
+                rowLength(row) = data(pointer) + 256 * data(pointer + 1)
                 pointer = pointer + 2
             Next row
 
-            For row = 0 To 7
-                bitPositions(row) = 2 ^ row
-            Next row
+            For c = 0 To 7
+                bitPositions(c) = 2 ^ c
+            Next c
 
             xresult = 2
             'Arrangement of data array: comp-order(low, high), bit order(hi to low)
 
             For row = 0 To imageHeight - 1
-                ReDim dataColour(0)
-                For c = 1 To rowOffset(row)
-                    ReDim Preserve dataColour(c - 1)
-                    dataColour(c - 1) = data(pointer)
+                ReDim rowData(0)
+                For c = 1 To rowLength(row)
+                    ReDim Preserve rowData(c - 1)
+                    rowData(c - 1) = data(pointer)
                     pointer = pointer + 1
                 Next c
                 count = 0
                 j = 0
                 Do
-                    redCount = dataColour(count)
+                    runType = rowData(count)
                     count = count + 1
-                    If redCount = 0 Then 'a run
-                        x = dataColour(count)
+                    If runType = 0 Then 'a run
+                        x = rowData(count)
                         count = count + 1
-                        y = dataColour(count)
+                        y = rowData(count)
                         count = count + 1
 
                         For r = 0 To x - 1 'repeat "run" amount of times
@@ -97,9 +97,9 @@ Module MspReader
                             Next k
 
                         Next r
-                    Else 'raw data of redCount length
-                        For r = 0 To redCount - 1
-                            y = dataColour(count)
+                    Else 'raw data of runType length
+                        For r = 0 To runType - 1
+                            y = rowData(count)
                             count = count + 1
 
                             For k = 0 To 7 'check each bit in the byte
@@ -114,7 +114,7 @@ Module MspReader
                         Next r
                     End If
 
-                Loop Until count = rowOffset(row)
+                Loop Until count = rowLength(row)
 
             Next row
 
